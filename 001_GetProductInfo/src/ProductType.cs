@@ -1,0 +1,31 @@
+namespace GetProductInfo {
+	public enum ProductType : uint {
+		Vista_Business = 0x00000006,
+		Vista_BusinessN = 0x00000010,
+		Cluster_Server = 0x00000012,
+		Data_Center_Server = 0x00000008,
+		Data_Center_Server_Core = 0x0000000C,
+		Enterprise = 0x00000004,
+		Enterprise_Server = 0x0000000A,
+		Enterprise_Server_Core = 0x0000000E,
+		Enterprise_Server_Ia64 = 0x0000000F,
+		Vista_Home_Basic = 0x00000002,
+		Vista_Home_Basic_N = 0x00000005,
+		Vista_Home_Premium = 0x00000003,
+		Home_Server = 0x00000013,
+		Server_For_Small_Business = 0x00000018,
+		Small_Business_Server = 0x00000009,
+		Small_Business_Server_Premium = 0x00000019,
+		Standard_Server = 0x00000007,
+		Standard_Server_Core = 0x0000000D,
+		Vista_Starter = 0x0000000B,
+		Storage_Enterprise_Server = 0x00000017,
+		Storage_Express_Server = 0x00000014,
+		Storage_Standard_Server = 0x00000015,
+		Storage_Workgroup_Server = 0x00000016,
+		Undefined = 0x00000000,
+		Unlicensed = 0xABCDABCD,
+		Vista_Ultimate = 0x00000001,
+		Web_Server = 0x00000011
+	}
+}
