@@ -3,7 +3,7 @@ using System.Linq;
 using System.Diagnostics;
 using System.Configuration;
 using Microsoft.VisualBasic;
-using ElsaRix.ApplicationForms;
+using CynorenComputing.ApplicationForms;
 using Microsoft.Win32;
 using Microsoft.VisualBasic.CompilerServices;
 using System.IO;

@@ -9,7 +9,7 @@ Imports System.Collections.ArrayList
 Imports ElsaRix.Data.Validation
 Imports System.Data.SqlClient
 Imports Microsoft.ApplicationBlocks.ExceptionManagement
-Imports ElsaRix.ApplicationForms
+Imports CynorenComputing.ApplicationForms
 
 Module Module1
 
