@@ -334,7 +334,7 @@ Public Module Module1
                 Else
                     padding = row("MDDOB")
                 End If
-                reportLine = padding
+                reportLine = reportLine & padding
 
                 'HTML report add
                 AddReportEntry(sr, hr, BackupReport, "ProcessResults", "<td class='" & classForSpan & "'>" & HtmlText(padding) & "</td>", 1, False, False, False, "", "", True)
