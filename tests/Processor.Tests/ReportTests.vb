@@ -27,7 +27,7 @@ Public Class ReportTests
     <Fact>
     Public Sub ProcessResultsReportsTheRowsWarningsAndCountsAndNotesThePatients()
         Using host As New TestHost(True, "Main surgery")
-            SearchTests.AddVersion3Patients(host.Database(1))
+            TestHost.AddVersion3Patients(host.Database(1))
             SetChecks(True, False)
             m_AddPatientNote = True
             Dim html As String = ""
@@ -71,7 +71,7 @@ Public Class ReportTests
     <Fact>
     Public Sub AbbreviatedReportsShortenReasonsAndDoctorsAndReportNoRecallsWhenEmpty()
         Using host As New TestHost(True, "Main surgery")
-            SearchTests.AddVersion3Patients(host.Database(1))
+            TestHost.AddVersion3Patients(host.Database(1))
             SetChecks(False, True)
             Dim html As String = ""
             Dim text As String = Report(populatePathDS(New Date(2026, 3, 5), New Date(2026, 3, 6), True, False, True, 1), False, 1, html)

@@ -36,6 +36,28 @@ Public NotInheritable Class TestHost
         End If
     End Sub
 
+    Private Shared ReadOnly Yesterday As String = Date.Today.AddDays(-1).ToString("yyyy-MM-dd 00:00:00")
+
+    ''' <summary>Five patients and their results, on 5 to 10 March 2026 and yesterday.</summary>
+    Public Shared Sub AddVersion3Patients(ByVal database As String)
+        TestHost.Execute(database,
+            "INSERT INTO CM_PATIENT VALUES (1, 'SMITH', 'John', '1960-04-02 00:00:00', '2123456781 1', '0298765432');" &
+            "INSERT INTO CM_PATIENT VALUES (2, 'JONES', 'Mary', '1975-11-20 00:00:00', '3123456789', '0299990000');" &
+            "INSERT INTO CM_PATIENT VALUES (3, 'MAC DONALD', 'Ann', '1980-01-01 00:00:00', '4123456789', NULL);" &
+            "INSERT INTO CM_PATIENT VALUES (4, 'BROWN', 'Peter', '1990-05-05 00:00:00', NULL, NULL);" &
+            "INSERT INTO CM_PATIENT VALUES (5, 'GREEN', 'Zoe', '1970-07-07 00:00:00', NULL, NULL);" &
+            "INSERT INTO PS_PATIENT_BILLING VALUES (1, 'Allergic to penicillin');" &
+            "INSERT INTO PS_PATIENT_BILLING VALUES (2, 'Prefers mornings #Check Patient DOB. Old#');" &
+            "INSERT INTO PS_PATIENT_BILLING VALUES (3, '');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (1, 1, 'SMITH,John', '1960-04-02 00:00:00', '2123456781', 'R', '2026-03-05 00:00:00', 'Dr. John A. Brown', 'FBC', 'Low Hb');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (2, 2, 'JONES,Maree', '1975-11-21 00:00:00', '3999999999', 'D', '2026-03-05 09:30:00', 'Dr Ann Lee', 'LFT', 'Raised ALT');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (3, 3, 'MACDONALD,Ann Marie', '1980-01-01 00:00:00', '4123456780', 'N', '2026-03-06 00:00:00', 'Dr Ann Lee', 'TSH', 'Repeat in 6 weeks');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (4, 4, 'BROWN,Peter', '1990-05-05 00:00:00', NULL, 'N', '2026-03-06 00:00:00', 'Dr Ann Lee', 'UEC', '');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (5, 5, 'GREEN,Zoe', '1800-01-01 00:00:00', NULL, 'X', '2026-03-06 00:00:00', 'Dr Ann Lee', 'ESR', 'Normal');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (6, 1, 'SMITH,John', '1960-04-02 00:00:00', NULL, 'D', '2026-03-10 00:00:00', 'Dr Ann Lee', 'INR', 'High');" &
+            "INSERT INTO MD_PATHOLOGY VALUES (7, 4, 'BROWN,Peter', '1990-05-05 00:00:00', NULL, 'R', '" & Yesterday & "', 'Dr Ann Lee', 'K', 'High');")
+    End Sub
+
     Public Function Database(ByVal configuration As Integer) As String
         Return Path.Combine(Folder, "hcn" & configuration & ".sqlite")
     End Function
