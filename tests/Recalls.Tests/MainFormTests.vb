@@ -1,0 +1,78 @@
+Imports System.Reflection
+Imports Microsoft.Win32
+
+''' <summary>
+''' frmMain behind the licence check: the wiring its Load does once the licence is settled, then
+''' View and Save Settings as the buttons run them.
+''' </summary>
+<Collection("Forms")>
+Public Class MainFormTests
+
+    Private Shared Sub Click(ByVal form As frmMain, ByVal handler As String)
+        GetType(frmMain).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {form, EventArgs.Empty})
+    End Sub
+
+    Private Shared Function PdfCount() As Integer
+        Dim folder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf").Length, 0)
+    End Function
+
+    <Fact>
+    Public Sub ViewSearchesTheChosenDatabaseListsAndPrintsTheResultsAndSaveKeepsTheChoice()
+        Using host As New TestHost(True, "Main surgery", "Branch"), main As New frmMain()
+            TestHost.AddVersion3Patients(host.Database(2))
+            For Each window As Control In {main, main.dtFrom, main.dtTo}
+                Dim handle As IntPtr = window.Handle
+            Next
+            variables.mainForm = main
+            main.m_onProcessingComplete = CType([Delegate].CreateDelegate(GetType(EventHandler), main,
+                GetType(frmMain).GetMethod("OnResultsComplete", BindingFlags.Instance Or BindingFlags.NonPublic)), EventHandler)
+            AddHandler main.ResultsComplete, AddressOf main.threadprocessResults
+            Processor.gsPrinter = "PDF"
+            Dim pdfsBefore As Integer = PdfCount()
+
+            main.dtFrom.Value = New Date(2026, 3, 5)
+            main.dtFrom.Checked = True
+            main.dtTo.Value = New Date(2026, 3, 6)
+            main.dtTo.Checked = True
+            main.ckDiscuss.Checked = True
+            main.ckUrgent.Checked = True
+            main.UcConfigurations1.setID(2)
+            Dim results As String() = Nothing
+            Dim unexpected As String = ""
+            Using viewer As New Ticker(Sub(dialog)
+                                           Dim view As frmView = TryCast(dialog, frmView)
+                                           If view Is Nothing And Not TypeOf dialog Is frmProcessing Then
+                                               unexpected &= dialog.GetType().Name & " "
+                                               dialog.Close()
+                                           End If
+                                           If view Is Nothing Then Exit Sub
+                                           results = view.lbResults.Items.Cast(Of String)().ToArray()
+                                           view.pbPrint.PerformClick()
+                                           view.Close()
+                                       End Sub)
+                Click(main, "pbView_Click")
+            End Using
+
+            Assert.Equal("", unexpected)
+            Assert.Equal("Processing", main.processingForm.lblProcessing.Text)
+            Assert.Equal("For tests checked from 5/03/2026 up to 6/03/2026", results(0))
+            Assert.StartsWith("SMITH,John2/04/1960", results(2))
+            Assert.StartsWith("JONES,Maree20/11/1975", results(3))
+            Dim html As String = File.ReadAllText(Path.Combine(host.Folder, "MD Results.htm"))
+            Assert.Contains("<td class='ReturnUrgently'>SMITH,John</td>", html)
+            Assert.Contains("<!--patientCount-->2<", html)
+            Assert.Contains("<!--hcnDB-->" & host.Database(1) & "<", html)
+            Assert.Contains("End of Report", html)
+            For i As Integer = 1 To 100
+                If PdfCount() > pdfsBefore Then Exit For
+                Threading.Thread.Sleep(200)
+            Next
+            Assert.Equal(pdfsBefore + 1, PdfCount())
+
+            Click(main, "pbSaveSettings_Click")
+            Assert.Equal(2, TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "ConfigurationID"))
+            Assert.Equal("True", TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "IncludeUrgentItems"))
+        End Using
+    End Sub
+End Class
