@@ -1,5 +1,3 @@
-Imports System.Threading
-
 ''' <summary>
 ''' The main window and the state of its search, shared with the worker thread and the dialogs.
 ''' </summary>

@@ -7,11 +7,6 @@
 ' Dates are stored as text 'yyyy-MM-dd HH:mm:ss' in DATETIME columns and come back as DateTime.
 ' Only what SQLite would read wrongly is translated: Convert(DateTime, 'd/m/y [time]', 103),
 ' FoxPro's {m/d/y} literals and FoxPro's double-quoted strings.
-Imports System.Globalization
-Imports System.IO
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Namespace Global.System.Data.OleDb
 

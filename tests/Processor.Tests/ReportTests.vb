@@ -1,5 +1,3 @@
-Imports Processor
-
 ''' <summary>
 ''' The report: ProcessResults on a search, with its checks, counts, bookmarks and patient notes.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports Processor
-
 ''' <summary>
 ''' The search and the patient notes, through SQL.vb, on databases made from the schema.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports Processor
-
 <Collection("Processor")>
 Public Class SettingsTests
 

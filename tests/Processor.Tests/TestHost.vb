@@ -1,6 +1,3 @@
-Imports Microsoft.Win32
-Imports Mono.Data.Sqlite
-
 ''' <summary>
 ''' A stand-in host for one test: its registry (the tests run with MONO_REGISTRY_PATH pointing at
 ''' a registry of their own), databases made from stubs/schema.sql, and a working folder holding

@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports Microsoft.Win32
-
 ''' <summary>
 ''' frmMain behind the licence check: the wiring its Load does once the licence is settled, then
 ''' View and Save Settings as the buttons run them.
@@ -73,6 +70,21 @@ Public Class MainFormTests
             Click(main, "pbSaveSettings_Click")
             Assert.Equal(2, TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "ConfigurationID"))
             Assert.Equal("True", TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "IncludeUrgentItems"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PathologyCommentsListThePatientsWithCommentsInTheChosenDatabase()
+        Using host As New TestHost(True, "Main surgery", "Branch"), main As New frmMain()
+            TestHost.AddVersion3Patients(host.Database(2))
+            variables.mainForm = main
+            main.UcConfigurations1.setID(2)
+            Using comments As New frmViewPathologyComments()
+                comments.Show()
+                Dim table As DataTable = CType(comments.dgComments.DataSource, DataTable)
+                Assert.Equal({"JONES"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Surname"))).ToArray())
+                Assert.Contains("#Check Patient DOB. Old#", CStr(table.Rows(0)("Comments")))
+            End Using
         End Using
     End Sub
 End Class
