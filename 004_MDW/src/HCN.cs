@@ -48,7 +48,8 @@ namespace HCN
         // The number of the configuration with this description, or 0 when none has it.
         public int ConfigurationNumber(string description)
         {
-            for (int i = 1; i <= ConfigurationCount; i++)
+            int count = ConfigurationCount;
+            for (int i = 1; i <= count; i++)
             {
                 if (Description(i) == description)
                 {
