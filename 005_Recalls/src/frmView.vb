@@ -25,9 +25,9 @@ Public Class frmView
         pbClose.SetBounds(704, 496, 80, 24)
         pbClose.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         pbClose.DialogResult = DialogResult.Cancel
+        ClientSize = New Size(792, 528)
         Controls.AddRange(New Control() {lbResults, pbPrint, pbClose})
         CancelButton = pbClose
-        ClientSize = New Size(792, 528)
         StartPosition = FormStartPosition.CenterParent
         Text = "Result Recalls"
     End Sub

@@ -36,6 +36,7 @@ Public Class MainFormTests
             main.ckUrgent.Checked = True
             main.UcConfigurations1.setID(2)
             Dim results As String() = Nothing
+            Dim printInside As Boolean = False
             Dim unexpected As String = ""
             Using viewer As New Ticker(Sub(dialog)
                                            Dim view As frmView = TryCast(dialog, frmView)
@@ -45,6 +46,7 @@ Public Class MainFormTests
                                            End If
                                            If view Is Nothing Then Exit Sub
                                            results = view.lbResults.Items.Cast(Of String)().ToArray()
+                                           printInside = view.ClientRectangle.Contains(view.pbPrint.Bounds)
                                            view.pbPrint.PerformClick()
                                            view.Close()
                                        End Sub)
@@ -52,6 +54,7 @@ Public Class MainFormTests
             End Using
 
             Assert.Equal("", unexpected)
+            Assert.True(printInside, "Print lies outside the results window")
             Assert.Equal("Processing", main.processingForm.lblProcessing.Text)
             Assert.Equal("For tests checked from 5/03/2026 up to 6/03/2026", results(0))
             Assert.StartsWith("SMITH,John2/04/1960", results(2))
