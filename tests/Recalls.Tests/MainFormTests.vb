@@ -77,6 +77,31 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub OnVersion2AnUnknownDatabaseFolderIsRefusedAndBrowseLiesOnTheSetupTab()
+        Dim messages As Integer = 0
+        Using host As New TestHost(False), main As New frmMain(), closer As New Ticker(Sub(dialog)
+                                                                                          messages += 1
+                                                                                          dialog.Close()
+                                                                                      End Sub)
+            ' Shown as a user sees it, behind the licence check that Load holds.
+            GetType(Form).GetEvent("Load").RemoveEventHandler(main, [Delegate].CreateDelegate(GetType(EventHandler), main,
+                GetType(frmMain).GetMethod("frmMain_Load", BindingFlags.Instance Or BindingFlags.NonPublic)))
+            main.UcConfigurations1.Visible = False
+            main.Show()
+            main.TabControl1.SelectedTab = main.tpSetup
+            Assert.True(main.tpSetup.ClientRectangle.Contains(main.pbBrowse.Bounds), "Browse lies outside the Setup tab")
+
+            For Each folder As String In {host.Folder, Path.Combine(host.Folder, "missing")}
+                main.efMDWPath.Select()
+                main.efMDWPath.Text = folder
+                main.pbBrowse.Select()
+            Next
+            Assert.Equal(1, messages)
+            Assert.Equal(host.Folder, main.efMDWPath.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PathologyCommentsListThePatientsWithCommentsInTheChosenDatabase()
         Using host As New TestHost(True, "Main surgery", "Branch"), main As New frmMain()
             TestHost.AddVersion3Patients(host.Database(2))
