@@ -5,8 +5,13 @@
 <Collection("Forms")>
 Public Class MainFormTests
 
-    Private Shared Sub Click(ByVal form As frmMain, ByVal handler As String)
-        GetType(frmMain).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {form, EventArgs.Empty})
+    Private Shared Function Handler(ByVal form As frmMain, ByVal name As String) As EventHandler
+        Return CType([Delegate].CreateDelegate(GetType(EventHandler), form,
+            GetType(frmMain).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic)), EventHandler)
+    End Function
+
+    Private Shared Sub Click(ByVal form As frmMain, ByVal name As String)
+        Handler(form, name)(form, EventArgs.Empty)
     End Sub
 
     Private Shared Function PdfCount() As Integer
@@ -22,8 +27,7 @@ Public Class MainFormTests
                 Dim handle As IntPtr = window.Handle
             Next
             variables.mainForm = main
-            main.m_onProcessingComplete = CType([Delegate].CreateDelegate(GetType(EventHandler), main,
-                GetType(frmMain).GetMethod("OnResultsComplete", BindingFlags.Instance Or BindingFlags.NonPublic)), EventHandler)
+            main.m_onProcessingComplete = Handler(main, "OnResultsComplete")
             AddHandler main.ResultsComplete, AddressOf main.threadprocessResults
             Processor.gsPrinter = "PDF"
             Dim pdfsBefore As Integer = PdfCount()
@@ -84,8 +88,7 @@ Public Class MainFormTests
                                                                                           dialog.Close()
                                                                                       End Sub)
             ' Shown as a user sees it, behind the licence check that Load holds.
-            GetType(Form).GetEvent("Load").RemoveEventHandler(main, [Delegate].CreateDelegate(GetType(EventHandler), main,
-                GetType(frmMain).GetMethod("frmMain_Load", BindingFlags.Instance Or BindingFlags.NonPublic)))
+            RemoveHandler main.Load, Handler(main, "frmMain_Load")
             main.UcConfigurations1.Visible = False
             main.Show()
             main.TabControl1.SelectedTab = main.tpSetup
