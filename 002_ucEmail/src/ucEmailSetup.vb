@@ -31,7 +31,7 @@ Partial Public Class ucEmailSetup
     'On an options change event this event is fired.
     Public Event OptionsChanged()
     ' Allow the label attached to the send check box to be variable.
-    Private m_sendLabel As String = "Send the output via email when run."
+    Private m_sendLabel As String = "Send nightly output via Email?"
 
     ' Property to change label on the CheckBox.
     Public Property SendCheckBoxLabel() As String
@@ -273,31 +273,30 @@ Partial Public Class ucEmailSetup
         ByVal e As System.EventArgs) _
         Handles efTo.TextChanged
         ' Load fills these boxes too, but optionsHaveChanged ignores those changes until
-        ' m_isLoaded is set. The event fires before m_To takes the new text, so a listener reading
-        ' Recipient still sees the previous value.
-        optionsHaveChanged()
+        ' m_isLoaded is set. m_To takes the new text first, so a listener reading Recipient sees it.
         ' save change
         m_To = sender.text
+        optionsHaveChanged()
     End Sub
 
     Private Sub efCC_TextChanged_1( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles efCC.TextChanged
-        ' Same order as efTo: during OptionsChanged, cc still returns the previous text.
-        optionsHaveChanged()
+        ' Same order as efTo: during OptionsChanged, cc already returns the new text.
         ' save change
         m_CC = sender.text
+        optionsHaveChanged()
     End Sub
 
     Private Sub efBCC_TextChanged_1( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles efBCC.TextChanged
-        ' Same order as efTo: during OptionsChanged, bcc still returns the previous text.
-        optionsHaveChanged()
+        ' Same order as efTo: during OptionsChanged, bcc already returns the new text.
         ' save change
         m_BCC = sender.text
+        optionsHaveChanged()
     End Sub
 
 
@@ -305,30 +304,30 @@ Partial Public Class ucEmailSetup
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles efFrom.TextChanged
-        ' Same order as efTo: during OptionsChanged, from still returns the previous text.
-        optionsHaveChanged()
+        ' Same order as efTo: during OptionsChanged, from already returns the new text.
         ' save change
         m_From = sender.text
+        optionsHaveChanged()
     End Sub
 
     Private Sub efSubject_TextChanged_1( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles efSubject.TextChanged
-        ' Same order as efTo: during OptionsChanged, Subject still returns the previous text.
-        optionsHaveChanged()
+        ' Same order as efTo: during OptionsChanged, Subject already returns the new text.
         ' save change
         m_Subject = sender.text
+        optionsHaveChanged()
     End Sub
 
     Private Sub efSMTP_TextChanged_1( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles efSMTP.TextChanged
-        ' Same order as efTo: during OptionsChanged, SMTP still returns the previous text.
-        optionsHaveChanged()
+        ' Same order as efTo: during OptionsChanged, SMTP already returns the new text.
         ' save change
         m_SMTP = sender.text
+        optionsHaveChanged()
     End Sub
 
     Public Function ValidEmail(ByVal strCheck As String) As Boolean

@@ -34,6 +34,14 @@ Public Class ControlTests
             Assert.True(email.saveSettings())
             Assert.False(email.EnableSend)
             Assert.Equal("doctor@example.test", email.Recipient)
+
+            ' A container that saves on OptionsChanged reads the edit that raised it.
+            Dim saved As String = ""
+            AddHandler email.OptionsChanged, Sub() saved = String.Join(" ", email.Recipient, email.cc, email.bcc, email.from, email.Subject, email.SMTP)
+            For Each name As String In {"efTo", "efCC", "efBCC", "efFrom", "efSubject", "efSMTP"}
+                box(name).Text = name & "@example.test"
+                Assert.Contains(name & "@example.test", saved)
+            Next
         End Using
     End Sub
 
