@@ -183,7 +183,7 @@ Partial Class frmMain
         'ckCheckDOB
         '
         Me.ckCheckDOB.AutoSize = True
-        Me.HelpProvider1.SetHelpKeyword(Me.ckCheckDOB, "Checks DOB on Pathology matches Medical Director")
+        Me.HelpProvider1.SetHelpString(Me.ckCheckDOB, "Checks DOB on Pathology matches Medical Director")
         Me.ckCheckDOB.Location = New System.Drawing.Point(16, 215)
         Me.ckCheckDOB.Name = "ckCheckDOB"
         Me.HelpProvider1.SetShowHelp(Me.ckCheckDOB, True)

@@ -39,13 +39,14 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Only writes the stack trace to the console, so UI-thread exceptions routed here are not
-    ''' shown to the user.
+    ''' Writes the stack trace to the console and shows the message, so the user learns that a
+    ''' save or a search's results failed.
     ''' </summary>
     Private Sub MYThreadHandler( _
            ByVal sender As Object, ByVal e As System.Threading.ThreadExceptionEventArgs)
 
         Console.WriteLine(e.Exception.StackTrace)
+        MsgBox(e.Exception.Message, MsgBoxStyle.Exclamation)
     End Sub
 
     Private m_MultipleDays As Boolean
@@ -405,10 +406,12 @@ Public Class frmMain
 
     Public m_onProcessingComplete As System.EventHandler
     ''' <summary>
-    ''' Runs on the worker thread. m_body is assigned only when processing succeeds.
+    ''' Runs on the worker thread. m_body is cleared first and assigned only when processing
+    ''' succeeds, so a failed search shows no results from an earlier one.
     ''' </summary>
     Public Sub threadProcedure()
 
+        m_body = Nothing
         Try
 
             Dim ds As DataSet = Processor.populatePathDS(m_FromDate, m_ToDate, m_includeDiscussItems, m_includeSeeCommentsItems, m_includeUrgentItems, UcConfigurations1.SelectedConfigurationID)
@@ -550,9 +553,8 @@ Public Class frmMain
 
     Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniRemovePathComments.Click
         If MsgBox("Are you sure you want to remove all Pathlogy Comments from PracSoft notes?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirmation") = MsgBoxResult.Yes Then
-            ' Uses the configuration ID captured when the configuration control loaded, not
-            ' the one currently selected.
-            RemoveExitingPathologyPatientNotes(m_ConfigurationID)
+            ' Uses the configuration currently selected on the Setup tab.
+            RemoveExitingPathologyPatientNotes(UcConfigurations1.SelectedConfigurationID)
             MsgBox("Update Complete", MsgBoxStyle.Information, "Completed")
         End If
     End Sub

@@ -77,6 +77,17 @@ Public Class MainFormTests
             Click(main, "pbSaveSettings_Click")
             Assert.Equal(2, TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "ConfigurationID"))
             Assert.Equal("True", TestHost.GetValue(TestHost.SettingsKey & "\ApplicationSettings", "IncludeUrgentItems"))
+
+            ' A second search that fails, here on a database that has gone, lists nothing of the first.
+            File.Delete(host.Database(2))
+            results = Nothing
+            Using viewer As New Ticker(Sub(dialog)
+                                           If TypeOf dialog Is frmView Then results = CType(dialog, frmView).lbResults.Items.Cast(Of String)().ToArray()
+                                           If Not TypeOf dialog Is frmProcessing Then dialog.Close()
+                                       End Sub)
+                Click(main, "pbView_Click")
+            End Using
+            Assert.Empty(results)
         End Using
     End Sub
 
@@ -105,17 +116,28 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub PathologyCommentsListThePatientsWithCommentsInTheChosenDatabase()
-        Using host As New TestHost(True, "Main surgery", "Branch"), main As New frmMain()
+    Public Sub PathologyCommentsAreListedAndRemovedInTheChosenDatabase()
+        Using host As New TestHost(True, "Main surgery", "Branch"), main As New frmMain(), answer As New Ticker(Sub(dialog)
+                                                                                                                 Dim yes As Button = dialog.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                                                                                                 If yes Is Nothing Then dialog.Close() Else yes.PerformClick()
+                                                                                                             End Sub)
             TestHost.AddVersion3Patients(host.Database(2))
             variables.mainForm = main
-            main.UcConfigurations1.setID(2)
+            ' Loaded on the first configuration, behind the licence check; then Branch is chosen.
+            RemoveHandler main.Load, Handler(main, "frmMain_Load")
+            main.UcConfigurations1.setID(1)
+            main.Show()
+            main.TabControl1.SelectedTab = main.tpSetup
+            CType(main.UcConfigurations1.Controls("cbDatabases"), ComboBox).SelectedIndex = 1
             Using comments As New frmViewPathologyComments()
                 comments.Show()
                 Dim table As DataTable = CType(comments.dgComments.DataSource, DataTable)
                 Assert.Equal({"JONES"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Surname"))).ToArray())
                 Assert.Contains("#Check Patient DOB. Old#", CStr(table.Rows(0)("Comments")))
             End Using
+
+            main.mniRemovePathComments.PerformClick()
+            Assert.Equal("Prefers mornings", TestHost.Scalar(host.Database(2), "SELECT GENERAL_NOTES FROM PS_PATIENT_BILLING WHERE PATIENT_ID = 2"))
         End Using
     End Sub
 End Class
