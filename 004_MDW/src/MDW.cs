@@ -45,7 +45,8 @@ namespace MDW
                 if (isV3Installed() == true)
                 {
                     // Check to see if we are running HCN 3.8 plus
-                    if (Conversions.ToDouble(MajorMinorVersion()) >= 3.8)
+                    string[] majorMinor = (Version() + ".0").Split('.');
+                    if (new System.Version(Conversions.ToInteger(majorMinor[0]), Conversions.ToInteger(majorMinor[1])) >= new System.Version(3, 8))
                     {
                         loglineStartPosition = 6;
                         if (osC.isRunningOnVista() == true)
@@ -107,8 +108,11 @@ namespace MDW
         {
             get
             {
-                // Locate the Database location either from the registry or by querying the location via SQL
-                locateMDwDB();
+                // Unless one was assigned, locate the Database location either from the registry or by querying the location via SQL
+                if (Information.IsNothing(m_Path))
+                {
+                    locateMDwDB();
+                }
                 return m_Path;
             }
             set
@@ -278,6 +282,7 @@ namespace MDW
                 else
                 {
                     object value = objectFound.GetValue(valueName);
+                    objectFound.Close();
                     if (Operators.ConditionalCompareObjectEqual(value, "", false))
                     {
                         valueSetting = null;
@@ -324,6 +329,7 @@ namespace MDW
                 else
                 {
                     object value = objectFound.GetValue(valueName);
+                    objectFound.Close();
                     if (Operators.ConditionalCompareObjectEqual(value, "", false))
                     {
                         valueSetting = null;
@@ -358,6 +364,7 @@ namespace MDW
                 }
                 else
                 {
+                    objectFound.Close();
                     return true;
                 }
             }
@@ -474,6 +481,10 @@ namespace MDW
             {
                 if (isV3Installed() == true)
                 {
+                    if (LocateLogLine("===== Backup completed", 37) == 0)
+                    {
+                        return "";
+                    }
                     SearchTerm = LogLines[LocateLogLine("===== Backup completed", 37)];
                     if (Information.IsNothing(SearchTerm))
                     {
@@ -732,6 +743,10 @@ namespace MDW
                     {
                         return LogLines[LocateLogLine("Error", 0)].Substring(loglineStartPosition);
                     }
+                }
+                if (LocateLogLine("PROGRESS", 0) == 0)
+                {
+                    return "";
                 }
                 return LogLines[(LocateLogLine("PROGRESS", 0) + 1)];
             }

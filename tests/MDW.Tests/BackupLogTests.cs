@@ -72,6 +72,13 @@ namespace MDW.Tests
                 Assert.Equal(2048, mdw.LastBackupSize());
                 Assert.Equal("No Errors detected", mdw.LastBackupErrorDescription());
                 Assert.Equal("20261215", mdw.DateFromBackupFileName(Path.GetFileName(zip)));
+
+                // A backup still running, or one that failed, has no completion line.
+                File.AppendAllLines(host.Folder + "\\HcnBackupLog.txt", new[] { Line("16/12/2026 11:00:00 PM", "===== Starting Backup =====") });
+                Assert.Equal("", new MDW().LastBackupSuccessfulText());
+
+                // From 3.8 the log is HcnBackupLog.log, 3.10 included.
+                Assert.EndsWith("HcnBackupLog.log", new MDW { OverrideVersionNumber = "3.10" }.backupLogName);
             }
         }
 
