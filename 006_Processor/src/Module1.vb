@@ -314,6 +314,8 @@ Public Module Module1
                         Case "N"
                             recallReason = "See Comments   "
                             seeCommentsCount = seeCommentsCount + 1
+                        Case Else
+                            recallReason = Trim(row("notation"))
                     End Select
                 End If
                 'Patient details
@@ -595,8 +597,7 @@ Public Module Module1
                 firstPathName = row("Patname")
             End If
 
-            ' A null DOB leaves pathDOB at Date's default value, and a null MDDOB does the same
-            ' for mdDOB.
+            ' A null MDDOB leaves mdDOB at Date's default value; a null DOB is not compared.
             If Not IsDBNull(row("DOB")) Then
                 pathDOB = row("DOB")
             End If
@@ -605,8 +606,9 @@ Public Module Module1
                 mdDOB = row("MDDOB")
             End If
 
-            ' The comparison is skipped when the pathology DOB equals either of these two dates.
-            If pathDOB <> #1/1/1800# And pathDOB <> #12/30/1899# Then
+            ' The comparison is skipped when the pathology DOB is missing or equals either of these
+            ' two dates.
+            If Not IsDBNull(row("DOB")) And pathDOB <> #1/1/1800# And pathDOB <> #12/30/1899# Then
                 'DOB doesn't match
                 If pathDOB <> mdDOB Then
                     DOBmessage = firstPathName & " Warning: Pathology DOB " & pathDOB.ToShortDateString & " doesn't match Medical Director DOB - " & mdDOB.ToShortDateString
@@ -653,9 +655,10 @@ Public Module Module1
                 End If
 
                 ' The full given names are compared first. Only if they differ is the first word
-                ' of each compared, so "John Paul" against "John" raises no warning.
-                If names(1).Trim.ToUpper <> row("MDFirstName").ToString.ToUpper Then
-                    If names(1).Trim.Split(" ")(0).ToUpper <> row("MDFirstName").split(" ")(0).ToString.ToUpper Then
+                ' of each compared, so "John Paul" against "John" raises no warning. A name with
+                ' no comma has no given names to compare.
+                If names.Length > 1 AndAlso names(1).Trim.ToUpper <> row("MDFirstName").ToString.ToUpper Then
+                    If names(1).Trim.Split(" ")(0).ToUpper <> row("MDFirstName").ToString.Split(" ")(0).ToUpper Then
                         formatMessage = HtmlText(firstPathName & " Warning: Pathology Firstname " & names(1) & " doesn't match Medical Director Firstname - " & row("MDFirstName").ToString.ToUpper)
                         ' A surname warning already in patientNote is kept, and the firstname
                         ' warning goes on the next line.
@@ -750,7 +753,8 @@ Public Module Module1
         name = name.Replace("  ", " ")
         NameComponents = name.Split(" ")
         ' Keeps the first word, the initial of the second and the last word, e.g. "Dr. John A.
-        ' Smith" gives "Dr J Smith". A one-word name throws.
+        ' Smith" gives "Dr J Smith". A one-word name is kept as it is.
+        If NameComponents.Length = 1 Then Return name
         name = NameComponents(0) & " " & NameComponents(1).Substring(0, 1) & " "
         name = name & NameComponents(NameComponents.Length - 1)
         AbrreviateDrName = name
@@ -781,6 +785,7 @@ Public Module Module1
             End If
 
             value = regKey.GetValue(valueName)
+            regKey.Close()
 
             ' If the key exists but the value does not, this sets Nothing. A ByRef Boolean or
             ' Integer argument then receives False or 0, overriding defaults such as m_CheckDOB =
@@ -1214,7 +1219,7 @@ Public Module Module1
 
         ' When the lookup returns "N/A", no version entry is written.
         If latestWebVersion <> "N/A" Then
-            If myVersion(applicationName) <= latestWebVersion Then
+            If myVersion(applicationName) < latestWebVersion Then
                 currentVersion = currentVersion & " (Version " & latestWebVersion & " available for download)"
                 AddReportEntry(sr, hr, BackupReport, "Processor", currentVersion, 0, False, False, False, "version")
             Else
@@ -1278,7 +1283,7 @@ Public Module Module1
             strElapsedTime = finishTime.Subtract(startTime).Hours.ToString & " Hours "
             strElapsedTime = strElapsedTime & finishTime.Subtract(startTime).Minutes.ToString & " Minutes "
             strElapsedTime = strElapsedTime & finishTime.Subtract(startTime).Seconds.ToString & "" & "." & _
-                        finishTime.Subtract(startTime).Milliseconds.ToString & " Seconds."
+                        finishTime.Subtract(startTime).Milliseconds.ToString("000") & " Seconds."
 
 
             AddReportEntry(sr, hr, BackupReport, "Processor", strElapsedTime, 0, False, False, False, "runDuration")
@@ -1343,6 +1348,9 @@ Public Module Module1
 
             'send the message
             clientHost.Send(routedMessage)
+            ' Disposing the message also releases the attached file.
+            routedMessage.Dispose()
+            clientHost.Dispose()
         Catch ex As Exception
             ExceptionManager.Publish(ex)
             ' Error 2002 is also the number AddReportEntry raises.

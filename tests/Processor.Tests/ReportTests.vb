@@ -37,6 +37,8 @@ Public Class ReportTests
             Assert.Equal(" For tests checked from 5/03/2026 up to 6/03/2026", lines(0))
             Assert.StartsWith(" Patient                 Checked     Phone Number  Checked By", lines(1))
             Assert.StartsWith("SMITH,John2/04/196005/03/2026  0298765432    Dr. John A. Brown        Return Urgently  FBC", lines(2))
+            ' A code other than N, R or D is shown as it stands, not as the row before's reason.
+            Assert.Contains("Dr Ann Lee               X                ESR", lines(6))
             Assert.Equal("This trial application will expire on 30/01/2009", lines(9))
 
             ' The HTML report: rows in their classes, warnings, and the counts at their bookmarks.
@@ -85,14 +87,14 @@ Public Class ReportTests
         End Using
     End Sub
 
-    Private Shared Function PathologyRow(ByVal pathName As String, ByVal surname As String, ByVal firstName As String, ByVal pathMedicare As Object, ByVal mdMedicare As Object, ByVal pathDOB As Date, ByVal mdDOB As Date) As DataRow
+    Private Shared Function PathologyRow(ByVal pathName As String, ByVal surname As String, ByVal firstName As String, ByVal pathMedicare As Object, ByVal mdMedicare As Object, ByVal pathDOB As Object, ByVal mdDOB As Date) As DataRow
         Dim table As New DataTable()
         For Each column As String In {"Patname", "MDSurname", "MDFirstName", "PathologyMedicareNumber", "PracsoftMedicareNumber"}
             table.Columns.Add(column, GetType(String))
         Next
         table.Columns.Add("DOB", GetType(Date))
         table.Columns.Add("MDDOB", GetType(Date))
-        Return table.Rows.Add(pathName, surname, firstName, If(pathMedicare, DBNull.Value), If(mdMedicare, DBNull.Value), pathDOB, mdDOB)
+        Return table.Rows.Add(pathName, surname, firstName, If(pathMedicare, DBNull.Value), If(mdMedicare, DBNull.Value), If(pathDOB, DBNull.Value), mdDOB)
     End Function
 
     <Fact>
@@ -113,8 +115,12 @@ Public Class ReportTests
             note = "" : checkPatientName(PathologyRow("Mac Donald,John Paul", "MACDONALD", "John", Nothing, Nothing, dob, dob), note) : Assert.Equal("", note)
             note = "" : checkPatientName(PathologyRow("Smyth,Jon", "SMITH", "John", Nothing, Nothing, dob, dob), note)
             Assert.Equal("Check Patient Surname. Last pathology result had: SMYTH" & vbNewLine & "Check Patient Firstname. Last pathology result had: JON", note)
+            note = "" : checkPatientName(PathologyRow("SMITH", "SMITH", "John", Nothing, Nothing, dob, dob), note) : Assert.Equal("", note)
+            note = "" : checkPatientName(PathologyRow("SMITH,John", "SMITH", Nothing, Nothing, Nothing, dob, dob), note)
+            Assert.Equal("Check Patient Firstname. Last pathology result had: JOHN", note)
 
-            ' DOB: the placeholder dates 1/1/1800 and 30/12/1899 are not compared.
+            ' DOB: a missing DOB and the placeholder dates 1/1/1800 and 30/12/1899 are not compared.
+            note = "" : checkDOB(PathologyRow("A,B", "A", "B", Nothing, Nothing, Nothing, dob), note) : Assert.Equal("", note)
             note = "" : checkDOB(PathologyRow("A,B", "A", "B", Nothing, Nothing, #1/1/1800#, dob), note) : Assert.Equal("", note)
             note = "" : checkDOB(PathologyRow("A,B", "A", "B", Nothing, Nothing, #12/30/1899#, dob), note) : Assert.Equal("", note)
             note = "" : checkDOB(PathologyRow("A,B", "A", "B", Nothing, Nothing, dob.AddDays(1), dob), note)
@@ -122,6 +128,7 @@ Public Class ReportTests
             CloseReportFile()
 
             Assert.Equal("Dr J Smith", AbrreviateDrName("Dr. John A. Smith"))
+            Assert.Equal("Lee", AbrreviateDrName("Lee"))
             Assert.Equal("abc  def", RemoveExistingPathologyNote("abc #x# def"))
             Assert.Equal("#abc", RemoveExistingPathologyNote("#abc"))
         End Using
