@@ -39,9 +39,12 @@ Module Module1
                 produceReport()
             End If
 
-            ' The trailer must be written before the file is read back, or the mailed copy lacks
-            ' it.
+            ' The trailer must be written before the file is printed or read back, or the printed
+            ' and mailed copies lack it.
             outputHTMLTrailer()
+            If gPrintReport Then
+                Process.Start(New ProcessStartInfo("MD Results.htm") With {.Verb = "print"})
+            End If
             oArrayList = New ArrayList()
             ' The path is relative, so the file is found through the current working directory.
             For Each sLine In File.ReadAllLines("MD Results.htm")
@@ -103,11 +106,6 @@ Module Module1
         ' abbreviations.
         If gAbbreviateRecallReason Then
             AddReportEntry(sr, hr, BackupReport, "ProduceReport", "Recall Reason (D) Discuss, (S) See Comments, (R.U.) Return Urgently", 1, False, False, False, "", "sectionHeading", False)
-        End If
-
-
-        If gPrintReport Then
-            Process.Start("MD Results.htm", "print")
         End If
 
     End Sub

@@ -60,10 +60,10 @@ Public Class OvernightRunTests
     End Sub
 
     <Fact>
-    Public Sub WithNoSavedDatesTheRunReportsYesterday()
+    Public Sub WithNoSavedDatesTheRunReportsYesterdayAndFinishesTheReportBeforePrinting()
         Using host As New TestHost(True, "Main surgery")
             TestHost.AddVersion3Patients(host.Database(1))
-            SaveSettings("ConfigurationID", "1")
+            SaveSettings("ConfigurationID", "1", "PrintReport", "True")
 
             Assert.Equal(0, RunRecallConsole(host))
 
@@ -71,6 +71,7 @@ Public Class OvernightRunTests
             Assert.Contains("For tests checked yesterday (" & Date.Today.AddDays(-1).ToShortDateString & ")", html)
             Assert.Contains("<td class='ReturnUrgently'>BROWN,Peter</td>", html)
             Assert.Contains("<!--patientCount-->1<", html)
+            Assert.Contains("End of Report", html)
         End Using
     End Sub
 End Class
