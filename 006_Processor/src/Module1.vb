@@ -96,7 +96,12 @@ Public Module Module1
         linesPerPage = e.MarginBounds.Height / printFont.GetHeight(e.Graphics)
         ' pageNumber and linenumber are module fields, so each PrintPage event carries on where
         ' the previous page stopped, and PrintReport resets them before printing. The line count
-        ' above is margin height over font height, e.g. 700 / 14 = 50 lines.
+        ' above is margin height over font height, e.g. 700 / 14 = 50 lines. Pages before the
+        ' start page are counted and their lines skipped.
+        Do While pageNumber < e.PageSettings.PrinterSettings.FromPage - 1
+            pageNumber = pageNumber + 1
+            linenumber = linenumber + Math.Ceiling(linesPerPage)
+        Loop
         pageNumber = pageNumber + 1
         ' Heading and subheading start two heading lines above the top margin, so they print
         ' inside the top margin.
@@ -787,11 +792,10 @@ Public Module Module1
             value = regKey.GetValue(valueName)
             regKey.Close()
 
-            ' If the key exists but the value does not, this sets Nothing. A ByRef Boolean or
-            ' Integer argument then receives False or 0, overriding defaults such as m_CheckDOB =
-            ' True.
+            ' If the key exists but the value does not, a Boolean argument keeps its initial
+            ' value, such as m_CheckDOB = True, and any other argument is set to Nothing.
             If IsNothing(value) Then 'value is nothing, value not set 
-                valueSetting = Nothing
+                If Not TypeOf valueSetting Is Boolean Then valueSetting = Nothing
             Else
                 valueSetting = value
             End If
@@ -1219,7 +1223,7 @@ Public Module Module1
 
         ' When the lookup returns "N/A", no version entry is written.
         If latestWebVersion <> "N/A" Then
-            If myVersion(applicationName) < latestWebVersion Then
+            If New System.Version(myVersion(applicationName)) < New System.Version(latestWebVersion) Then
                 currentVersion = currentVersion & " (Version " & latestWebVersion & " available for download)"
                 AddReportEntry(sr, hr, BackupReport, "Processor", currentVersion, 0, False, False, False, "version")
             Else

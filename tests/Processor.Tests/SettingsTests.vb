@@ -4,6 +4,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub SettingsAreSavedAndRetrievedAndNeedTheInstallDate()
         Using host As New TestHost(True, "Main surgery")
+            m_CheckDOB = True
             SaveApplicationSetting("ApplicationSettings", "To", "practice@example.test")
             SaveApplicationSetting("ApplicationSettings", "SendEmail", True)
             SaveApplicationSetting("ApplicationSettings", "ConfigurationID", 2)
@@ -17,14 +18,13 @@ Public Class SettingsTests
             Assert.Equal(2, m_ConfigurationID)
             Assert.Equal(New Date(2026, 3, 5), gFromDate)
             Assert.Equal("new", m_LicenceKey)
-            ' A setting that was never saved comes back off.
-            Assert.False(m_CheckDOB)
+            ' A check that was never saved keeps its default.
+            Assert.True(m_CheckDOB)
 
             SaveApplicationSetting("ApplicationSettings", "Timestamp", "46000.5")
             SaveApplicationSetting("ApplicationSettings", "TimestampHash", "0")
             Assert.True(RetrieveAllApplicationSettings())
             Assert.Equal(Date.FromOADate(46000.5), m_installDate)
-            m_CheckDOB = True
         End Using
     End Sub
 
