@@ -467,8 +467,11 @@ Public Class frmMain
             Me.pbView.Enabled = True
             results.ShowDialog()
         Catch ex As Exception
-            ' Raised from a UI event handler, so any failure here also skips the remaining
-            ' steps, such as closing the report file.
+            ' Raised from a UI event handler; the report is finished and closed, and the timer
+            ' stopped, first.
+            outputHTMLTrailer()
+            CloseReportFile()
+            Timer1.Stop()
             Err.Raise(2101, "Thread Process Results ", ex.Message)
         End Try
     End Sub
