@@ -57,7 +57,13 @@ Partial Public Class ucEmailSetup
             m_HelpProvider = Value
             'set the internal controls helpprovider is the external changed 
             If Not IsNothing(m_HelpProvider) Then
-                ' Nothing keeps the current internal provider.
+                ' Nothing keeps the current internal provider. The help strings move to the new
+                ' provider with it.
+                For Each c As Control In New Control() {efTo, efFrom, efCC, efBCC, efSubject, efSMTP, ckSendByEmail}
+                    HelpProvider1.SetShowHelp(c, False)
+                    m_HelpProvider.SetHelpString(c, HelpProvider1.GetHelpString(c))
+                    m_HelpProvider.SetShowHelp(c, True)
+                Next
                 HelpProvider1 = m_HelpProvider
             End If
         End Set
@@ -331,7 +337,7 @@ Partial Public Class ucEmailSetup
     End Sub
 
     Public Function ValidEmail(ByVal strCheck As String) As Boolean
-        Dim objRegEx As Regex = New Regex("\S+@\S+\.\S+")
+        Dim objRegEx As Regex = New Regex("^\S+@\S+\.\S+$")
         If objRegEx.IsMatch(strCheck) Then
             Return True
         Else

@@ -30,6 +30,12 @@ Partial Public Class ucSchedule
         Set(ByVal Value As System.Windows.Forms.HelpProvider)
             m_HelpProvider = Value
             If Not IsNothing(m_HelpProvider) Then
+                ' The help strings move to the new provider with it.
+                For Each c As Control In New Control() {ckScheduled, dtStartTime}
+                    HelpProvider1.SetShowHelp(c, False)
+                    m_HelpProvider.SetHelpString(c, HelpProvider1.GetHelpString(c))
+                    m_HelpProvider.SetShowHelp(c, True)
+                Next
                 HelpProvider1 = m_HelpProvider
             End If
         End Set
