@@ -65,7 +65,7 @@ namespace MDW
                 }
                 else
                 {
-                    if (Information.IsNothing(MDDbPath))
+                    if (MDDbPath == null)
                     {
                         return "Backup.log";
                     }
@@ -109,7 +109,7 @@ namespace MDW
             get
             {
                 // Unless one was assigned, locate the Database location either from the registry or by querying the location via SQL
-                if (Information.IsNothing(m_Path))
+                if (m_Path == null)
                 {
                     locateMDwDB();
                 }
@@ -175,7 +175,7 @@ namespace MDW
             string sVersion = "";
 
             // if the version number has not been overridden, determine the version of this install of MD
-            if (Information.IsNothing(m_overrideVersionNumber))
+            if (m_overrideVersionNumber == null)
             {
                 // Check to see if Version 3 is installed or not
                 if (isV3Installed() == true)
@@ -271,7 +271,7 @@ namespace MDW
                     // open the key with read-only permission
                     objectFound = Registry.LocalMachine.OpenSubKey("Software\\Medical Director for Windows\\" + subKey);
                 }
-                if (Information.IsNothing(objectFound))
+                if (objectFound == null)
                 {
                     if (!CreateApplicationKey(subKey, valueName))
                     {
@@ -318,7 +318,7 @@ namespace MDW
                     // open the key with read-only permission
                     objectFound = Registry.LocalMachine.OpenSubKey("Software\\Medical Director for Windows\\" + subKey);
                 }
-                if (Information.IsNothing(objectFound))
+                if (objectFound == null)
                 {
                     if (!CreateApplicationKey(subKey, valueName))
                     {
@@ -354,11 +354,11 @@ namespace MDW
             string tempVersionNumber = "";
 
             // if the version number has not been overridden, check for the existence of the MD entry in the registry
-            if (Information.IsNothing(m_overrideVersionNumber))
+            if (m_overrideVersionNumber == null)
             {
                 // open the key with read-only permission
                 objectFound = Registry.LocalMachine.OpenSubKey("Software\\Health Communication Network\\Medical Director");
-                if (Information.IsNothing(objectFound))
+                if (objectFound == null)
                 {
                     return false;
                 }
@@ -395,7 +395,7 @@ namespace MDW
             try
             {
                 RegistryKey subkeyDefinition = Registry.LocalMachine.CreateSubKey("Software\\ElsaRix\\MD Result Recalls\\" + SubKey);
-                if (Information.IsNothing(subkeyDefinition))
+                if (subkeyDefinition == null)
                 {
                     CreateApplicationKey = false;
                 }
@@ -444,7 +444,7 @@ namespace MDW
                 }
                 else
                 {
-                    LastBackupSize = Conversions.ToLong("0.0");
+                    LastBackupSize = 0;
                 }
             }
             catch (Exception)
@@ -486,7 +486,7 @@ namespace MDW
                         return "";
                     }
                     SearchTerm = LogLines[LocateLogLine("===== Backup completed", 37)];
-                    if (Information.IsNothing(SearchTerm))
+                    if (SearchTerm == null)
                     {
                         return "Unable to locate log file";
                     }
@@ -540,9 +540,9 @@ namespace MDW
                 if (isV3Installed() == true)
                 {
                     // In V3 line 1 is where the starting date and time are placed.  Find the "/" as the first character of a date, 3 characters preceding would contain hours
-                    if (Information.IsNothing(LogLines[0]))
+                    if (LogLines[0] == null)
                     {
-                        return new DateTime(599266080000000000);
+                        return new DateTime(1900, 1, 1);
                     }
                     else
                     {
@@ -558,11 +558,11 @@ namespace MDW
                         // Extract the Date from log line
                         return Conversions.ToDate(LogLines[tempDateLoc].Substring(LogLines[tempDateLoc].IndexOf(":") + 2));
                     }
-                    return new DateTime(599266080000000000);
+                    return new DateTime(1900, 1, 1);
                 }
                 
             }
-            return new DateTime(599266080000000000);
+            return new DateTime(1900, 1, 1);
         }
         public DateTime LastBackupStartTime()
         {
@@ -576,7 +576,7 @@ namespace MDW
                     // In V3 line 1 is where the starting date and time are placed.  Find the "/" as the first character of a date, 3 characters preceding would contain hours
                     foreach (string s in LogLines)
                     {
-                        if (Information.IsNothing(s))
+                        if (s == null)
                         {
                             break;
                         }
@@ -590,11 +590,11 @@ namespace MDW
                 }
                 else
                 {
-                    return new DateTime(599266080000000000);
+                    return new DateTime(1900, 1, 1);
 
                 }
             }
-            return new DateTime(599266080000000000);
+            return new DateTime(1900, 1, 1);
         }
         public DateTime LastBackupEndTime()
         {
@@ -607,7 +607,7 @@ namespace MDW
                     // In V3 line 1 is where the starting date and time are placed.  Find the "/" as the first character of a date, 3 characters preceding would contain hours
                     foreach (string s in LogLines)
                     {
-                        if (Information.IsNothing(s))
+                        if (s == null)
                         {
                             break;
                         }
@@ -630,7 +630,7 @@ namespace MDW
                     }
                 }
             }
-            return new DateTime(599266080000000000);
+            return new DateTime(1900, 1, 1);
         }
 
         public TimeSpan LastBackupDuration()
@@ -693,7 +693,7 @@ namespace MDW
             {
                 if (isV3Installed() == true)
                 {
-                    if (Information.IsNothing(LogLines[0]))
+                    if (LogLines[0] == null)
                     {
                         return "Unable to locate log file";
                     }
@@ -721,7 +721,7 @@ namespace MDW
                     else
                     {
                         // Return a date in 1900
-                        return Conversions.ToString(new DateTime(599266080000000000));
+                        return Conversions.ToString(new DateTime(1900, 1, 1));
                     }
                 }
             }
@@ -779,7 +779,7 @@ namespace MDW
         public bool CompressedBackup()
         {
             LoadBackupLog();
-            return m_logLoaded && Operators.CompareString(LogLines[LocateLogLine("Compression:", 0)], "Compression: TRUE", false) == 0;
+            return m_logLoaded && LogLines[LocateLogLine("Compression:", 0)] == "Compression: TRUE";
         }
 
         // Loads the Backup log into a local array for processing
@@ -844,12 +844,12 @@ namespace MDW
                             // Pull a line from the Backup log
                             currentLine = readLogFile.ReadLine();
 
-                            if (!Information.IsNothing(currentLine))
+                            if (currentLine != null)
                             {
                                 // Check to see if theose are the Lines indicating the particular backup is being ignored
                                 if (currentLine.Length > (58 + loglineStartPosition))
                                 {
-                                    if (Operators.CompareString(currentLine.Substring((37 + loglineStartPosition), "===== Starting Backup".Length), "===== Starting Backup", false) == 0)
+                                    if (currentLine.Substring((37 + loglineStartPosition), "===== Starting Backup".Length) == "===== Starting Backup")
                                     {
                                         // Found our header lines, reset the counter and clear the array so we only show the current Backup run
                                         lineNumber = 0;
@@ -857,7 +857,7 @@ namespace MDW
                                         ignoreLines = false;  // Start codding again with the next line read
 
                                     }
-                                    else if (Operators.CompareString(currentLine, "RESTORE ************************************************************", false) == 0)
+                                    else if (currentLine == "RESTORE ************************************************************")
                                     {
                                         ignoreLines = true;
 
@@ -865,7 +865,7 @@ namespace MDW
                                 }
 
                                 // This is a log that started with Backup, stop evaluating any additional lines once the Restore line is found
-                                if (!Information.IsNothing(currentLine) & (ignoreLines == false))
+                                if (currentLine != null & (ignoreLines == false))
                                 {
                                     LogLines[lineNumber] = currentLine;
                                 }
@@ -920,7 +920,7 @@ namespace MDW
                             currentLine = readLogFile.ReadLine();
 
                             // Check to see if theose are the Lines indicating the particular backup is being ignored
-                            if (Operators.CompareString(currentLine, "BACKUP ************************************************************", false) == 0)
+                            if (currentLine == "BACKUP ************************************************************")
                             {
                                 // Found our header lines, reset the counter and clear the array so we only show the current Backup run
                                 lineNumber = 0;
@@ -928,14 +928,14 @@ namespace MDW
                                 ignoreLines = false;  // Start codding again with the next line read
 
                             }
-                            else if (Operators.CompareString(currentLine, "RESTORE ************************************************************", false) == 0)
+                            else if (currentLine == "RESTORE ************************************************************")
                             {
                                 ignoreLines = true;
 
                             }
 
                             // This is a log that started with Backup, stop evaluating any additional lines once the Restore line is found
-                            if (!Information.IsNothing(currentLine) & (ignoreLines == false))
+                            if (currentLine != null & (ignoreLines == false))
                             {
                                 LogLines[lineNumber] = currentLine;
                             }
@@ -976,11 +976,11 @@ namespace MDW
             foreach (string line in LogLines)
             {
                 lineCount = lineCount + 1;
-                if (Information.IsNothing(line))
+                if (line == null)
                 {
                     return 0;
                 }
-                if ((line.Length >= (StartingColumn + loglineStartPosition + SearchText.Length)) && (Operators.CompareString(line.Substring((StartingColumn + loglineStartPosition), SearchText.Length), SearchText, false) == 0))
+                if ((line.Length >= (StartingColumn + loglineStartPosition + SearchText.Length)) && (line.Substring((StartingColumn + loglineStartPosition), SearchText.Length) == SearchText))
                 {
                     return (lineCount - 1);
                 }
