@@ -557,7 +557,7 @@ Public Class frmMain
     Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniRemovePathComments.Click
         If MsgBox("Are you sure you want to remove all Pathlogy Comments from PracSoft notes?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirmation") = MsgBoxResult.Yes Then
             ' Uses the configuration currently selected on the Setup tab.
-            RemoveExitingPathologyPatientNotes(UcConfigurations1.SelectedConfigurationID)
+            RemoveExistingPathologyPatientNotes(UcConfigurations1.SelectedConfigurationID)
             MsgBox("Update Complete", MsgBoxStyle.Information, "Completed")
         End If
     End Sub

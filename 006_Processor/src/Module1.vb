@@ -194,7 +194,7 @@ Public Module Module1
     End Sub
 
     Public Function validateSettings(ByVal fromDate As Date, ByVal toDate As Date, ByVal MDWPath As String) As Boolean
-        Dim HCN_X As New MDW.MDW
+        Dim mdwInfo As New MDW.MDW
         Dim settingsValid As Boolean
         'dates range valid? 
         'from must be less than or equal to todate
@@ -205,7 +205,7 @@ Public Module Module1
         End If
 
         ' Valid when isV3Installed is True or MDWPath is an existing directory.
-        If HCN_X.isV3Installed = True Then
+        If mdwInfo.isV3Installed = True Then
             settingsValid = True
         ElseIf Directory.Exists(MDWPath) Then
             settingsValid = True
@@ -381,7 +381,7 @@ Public Module Module1
                     If IsDBNull(row("checkedby")) Then
                         padding = " ".padright(15)
                     Else
-                        padding = AbrreviateDrName(row("checkedby")).padright(15)
+                        padding = AbbreviateDrName(row("checkedby")).padright(15)
                     End If
                 Else 'just padright to 25
                     If IsDBNull(row("checkedby")) Then
@@ -751,7 +751,7 @@ Public Module Module1
         End Try
     End Sub
 
-    Public Function AbrreviateDrName(ByVal name As String) As String
+    Public Function AbbreviateDrName(ByVal name As String) As String
         Dim NameComponents() As String
         name = name.Trim
         name = name.Replace(".", " ")
@@ -762,7 +762,7 @@ Public Module Module1
         If NameComponents.Length = 1 Then Return name
         name = NameComponents(0) & " " & NameComponents(1).Substring(0, 1) & " "
         name = name & NameComponents(NameComponents.Length - 1)
-        AbrreviateDrName = name
+        AbbreviateDrName = name
     End Function
 
     Private Function HtmlText(ByVal text As String) As String
@@ -1031,7 +1031,7 @@ Public Module Module1
         Dim bookmarkCode As String = ""
         Dim errorHtml As String
         Dim styleHtml As String
-        Dim entrypositon As Integer = 0
+        Dim entryPosition As Integer = 0
 
         errorHtml = "<span style=""color: red"">"
         styleHtml = "<span class=""" & Style & """>"
@@ -1067,12 +1067,12 @@ Public Module Module1
                     lines(lineCount) = lines(lineCount).Insert((linePosition + bookmarkCode.Length) + errorHtml.Length + ReportText.Length, "</span>")
                 End If
                 If Style <> "" Then
-                    entrypositon = linePosition + bookmarkCode.Length
+                    entryPosition = linePosition + bookmarkCode.Length
                     If fError Then
-                        entrypositon = entrypositon + errorHtml.Length
+                        entryPosition = entryPosition + errorHtml.Length
                     End If
-                    lines(lineCount) = lines(lineCount).Insert(entrypositon, styleHtml)
-                    lines(lineCount) = lines(lineCount).Insert((entrypositon) + styleHtml.Length + ReportText.Length, "</span>")
+                    lines(lineCount) = lines(lineCount).Insert(entryPosition, styleHtml)
+                    lines(lineCount) = lines(lineCount).Insert((entryPosition) + styleHtml.Length + ReportText.Length, "</span>")
                 End If
             End If
             lineCount = lineCount + 1
@@ -1247,14 +1247,12 @@ Public Module Module1
 
     Private Function myVersion(ByVal applicationName As String) As String
         Dim i As Integer
-        Dim name As System.Reflection.AssemblyName
         Dim thisAssembly As System.Reflection.Assembly
         Dim assemblies As System.Reflection.Assembly()
         Dim versionString As String
 
         Try
 
-            name = New System.Reflection.AssemblyName
             '  ' Get Current Assembly
             assemblies = System.Threading.Thread.GetDomain.GetAssemblies
             thisAssembly = Nothing

@@ -74,20 +74,18 @@ Public Module SQL
         Dim oleDbConn As OleDbConnection
         Dim oleDBAdapt As OleDbDataAdapter
         Dim dsPath As DataSet
-        Dim sSQL As String
-        Dim gMasterSelect As String
-        Dim gDateSelect As String
-        Dim gNotationSet As String
-        gMasterSelect = ""
-        gDateSelect = ""
-        gNotationSet = ""
+        Dim masterSelect As String
+        Dim dateSelect As String
+        Dim notationSet As String
+        masterSelect = ""
+        dateSelect = ""
+        notationSet = ""
 
 
         'setup a connection
         oleDbConn = New OleDbConnection
         'create a dataset
         dsPath = New DataSet
-        sSQL = ""
 
         Try
             ' A Date parameter left as Nothing equals the Date default, which means no bound on
@@ -96,18 +94,18 @@ Public Module SQL
                 ' CStr formats the date in the current culture, while style 103 reads the string
                 ' as day/month/year, so both must agree for the bound to be right. The time part
                 ' of FromDate is included as well.
-                gDateSelect = "(MD_PATHOLOGY.CHECKED_DATE >= Convert(DateTime, '" & CStr(FromDate) & "', 103)  )"
+                dateSelect = "(MD_PATHOLOGY.CHECKED_DATE >= Convert(DateTime, '" & CStr(FromDate) & "', 103)  )"
                 ' gDateSelectionComment is module-level text describing the range used. It is
                 ' rewritten on every call, so it always describes the last query built.
                 gDateSelectionComment = " For tests checked from " & FromDate.ToShortDateString
             End If
             If ToDate <> Nothing Then
-                If gDateSelect = "" Then
-                    gDateSelect = "(MD_PATHOLOGY.CHECKED_DATE <= Convert(DateTime, '" & CStr(ToDate) & "', 103) )"
+                If dateSelect = "" Then
+                    dateSelect = "(MD_PATHOLOGY.CHECKED_DATE <= Convert(DateTime, '" & CStr(ToDate) & "', 103) )"
                     gDateSelectionComment = " For tests checked up to " & ToDate.ToShortDateString
                 Else
-                    gDateSelect &= " AND "
-                    gDateSelect &= "(MD_PATHOLOGY.CHECKED_DATE <= Convert(DateTime, '" & CStr(ToDate) & "', 103) )"
+                    dateSelect &= " AND "
+                    dateSelect &= "(MD_PATHOLOGY.CHECKED_DATE <= Convert(DateTime, '" & CStr(ToDate) & "', 103) )"
                     ' This uses FromDate as well, and the branch is only reached when FromDate was
                     ' set.
                     gDateSelectionComment = " For tests checked from " & FromDate.ToShortDateString & " up to " & ToDate.ToShortDateString
@@ -115,51 +113,51 @@ Public Module SQL
             End If
 
             'if no date set or include all then create sql for yesterday
-            If gDateSelect = "" Then
-                gDateSelect = "(MD_PATHOLOGY.CHECKED_DATE = convert(DateTime, '" & DateTime.Now.AddDays(-1).ToShortDateString & "', 103) )"
+            If dateSelect = "" Then
+                dateSelect = "(MD_PATHOLOGY.CHECKED_DATE = convert(DateTime, '" & DateTime.Now.AddDays(-1).ToShortDateString & "', 103) )"
                 gDateSelectionComment = " For tests checked yesterday (" & DateTime.Now.AddDays(-1).ToShortDateString & ")"
             End If
             'determine what results to include in results selection
             If IncludeDiscuss = True Then
-                gNotationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'D' ) "
+                notationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'D' ) "
             End If
             If IncludeSeeComments = True Then
-                If gNotationSet = "" Then
+                If notationSet = "" Then
                     ' NOT LIKE '' drops empty comments. A NULL comment also fails the test, so
                     ' "see comments" rows need real text.
-                    gNotationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'N' and MD_PATHOLOGY.COMMENT NOT LIKE '' ) "
+                    notationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'N' and MD_PATHOLOGY.COMMENT NOT LIKE '' ) "
                 Else
-                    gNotationSet = "(" & gNotationSet & " OR (MD_PATHOLOGY.NOTATION_CODE = 'N' AND MD_PATHOLOGY.COMMENT NOT LIKE '' ) ) "
+                    notationSet = "(" & notationSet & " OR (MD_PATHOLOGY.NOTATION_CODE = 'N' AND MD_PATHOLOGY.COMMENT NOT LIKE '' ) ) "
                 End If
             End If
             If IncludeUrgent = True Then
-                If gNotationSet = "" Then
-                    gNotationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'R') "
+                If notationSet = "" Then
+                    notationSet = " (MD_PATHOLOGY.NOTATION_CODE = 'R') "
                 Else
                     ' The flags are joined with OR, so a row qualifies if it has any selected
                     ' notation. With no flag set, only the date filter applies.
-                    gNotationSet = "(" & gNotationSet & "or (MD_PATHOLOGY.NOTATION_CODE = 'R') )"
+                    notationSet = "(" & notationSet & "or (MD_PATHOLOGY.NOTATION_CODE = 'R') )"
                 End If
             End If
 
             'sql that gets all pathology reports based on constraints added
-            gMasterSelect = "SELECT MD_PATHOLOGY.Patient_NAME as PathologyPatient_name, CM_PATIENT.SURNAME as MDSurname, CM_PATIENT.FIRST_NAME as MDFirstName,CM_PATIENT.MEDICARE_NO as PracsoftMedicareNumber, MD_PATHOLOGY.MEDICARE_NO PathologyMedicareNumber, CM_PATIENT.DOB as MDDOB, MD_PATHOLOGY.DOB as DOB, MD_PATHOLOGY.NOTATION_CODE AS notation, MD_PATHOLOGY.CHECKED_DATE AS checkDate, MD_PATHOLOGY.PATIENT_ID AS ur_id, MD_PATHOLOGY.PATIENT_NAME as patname, MD_PATHOLOGY.CHECKED_BY_NAME AS checkedby, CM_PATIENT.PHONE_HOME as phone, MD_PATHOLOGY.TEST_NAME AS testname, MD_PATHOLOGY.COMMENT AS comment "
-            gMasterSelect &= "FROM MD_PATHOLOGY INNER JOIN CM_PATIENT ON MD_PATHOLOGY.PATIENT_ID = CM_PATIENT.PATIENT_ID WHERE "
+            masterSelect = "SELECT MD_PATHOLOGY.Patient_NAME as PathologyPatient_name, CM_PATIENT.SURNAME as MDSurname, CM_PATIENT.FIRST_NAME as MDFirstName,CM_PATIENT.MEDICARE_NO as PracsoftMedicareNumber, MD_PATHOLOGY.MEDICARE_NO PathologyMedicareNumber, CM_PATIENT.DOB as MDDOB, MD_PATHOLOGY.DOB as DOB, MD_PATHOLOGY.NOTATION_CODE AS notation, MD_PATHOLOGY.CHECKED_DATE AS checkDate, MD_PATHOLOGY.PATIENT_ID AS ur_id, MD_PATHOLOGY.PATIENT_NAME as patname, MD_PATHOLOGY.CHECKED_BY_NAME AS checkedby, CM_PATIENT.PHONE_HOME as phone, MD_PATHOLOGY.TEST_NAME AS testname, MD_PATHOLOGY.COMMENT AS comment "
+            masterSelect &= "FROM MD_PATHOLOGY INNER JOIN CM_PATIENT ON MD_PATHOLOGY.PATIENT_ID = CM_PATIENT.PATIENT_ID WHERE "
             ' This appends directly after "WHERE ", so the notation set goes first, and AND is
             ' added before the date filter only when a notation set is present.
-            If gNotationSet <> "" Then
-                gMasterSelect = gMasterSelect & gNotationSet
+            If notationSet <> "" Then
+                masterSelect = masterSelect & notationSet
             End If
-            If gDateSelect <> "" Then
-                If gNotationSet <> "" Then
-                    gMasterSelect &= " AND "
+            If dateSelect <> "" Then
+                If notationSet <> "" Then
+                    masterSelect &= " AND "
                 End If
-                gMasterSelect = gMasterSelect & gDateSelect
+                masterSelect = masterSelect & dateSelect
             End If
             'sort by date
-            gMasterSelect &= " ORDER BY MD_PATHOLOGY.CHECKED_DATE "
+            masterSelect &= " ORDER BY MD_PATHOLOGY.CHECKED_DATE "
 
-            oleDBAdapt = New OleDbDataAdapter(gMasterSelect, oleDbConn)
+            oleDBAdapt = New OleDbDataAdapter(masterSelect, oleDbConn)
             'set the connection string
             oleDbConn.ConnectionString = sbuildMDW3ConnectionString(configurationid)
             'load data set
@@ -182,79 +180,77 @@ Public Module SQL
         Dim oleDbConn As OleDbConnection
         Dim oleDBAdapt As OleDbDataAdapter
         Dim dsPath As DataSet
-        Dim sSQL As String
-        Dim gMasterSelect As String
-        Dim gDateSelect As String
-        Dim gNotationSet As String
-        gMasterSelect = ""
-        gDateSelect = ""
-        gNotationSet = ""
+        Dim masterSelect As String
+        Dim dateSelect As String
+        Dim notationSet As String
+        masterSelect = ""
+        dateSelect = ""
+        notationSet = ""
 
 
         'setup a connection
         oleDbConn = New OleDbConnection
         'create a dataset
         dsPath = New DataSet
-        sSQL = ""
 
         Try
             Console.WriteLine("In populate path ds mdw2")
 
             If FromDate <> Nothing Then
-                gDateSelect = "(CheckDate >= " & sBuildDBDate(FromDate) & " )"
+                dateSelect = "(CheckDate >= " & sBuildDBDate(FromDate) & " )"
                 gDateSelectionComment = " For tests checked from " & FromDate.ToShortDateString
             End If
             If ToDate <> Nothing Then
-                If gDateSelect = "" Then
-                    gDateSelect = "(checkDate <= " & sBuildDBDate(ToDate) & " )"
+                If dateSelect = "" Then
+                    dateSelect = "(checkDate <= " & sBuildDBDate(ToDate) & " )"
                     gDateSelectionComment = " For tests checked up to " & ToDate.ToShortDateString
                 Else
-                    gDateSelect &= " AND "
-                    gDateSelect &= "(checkDate <= " & sBuildDBDate(ToDate) & " )"
+                    dateSelect &= " AND "
+                    dateSelect &= "(checkDate <= " & sBuildDBDate(ToDate) & " )"
                     gDateSelectionComment = " For tests checked from " & FromDate.ToShortDateString & " up to " & ToDate.ToShortDateString
                 End If
             End If
 
             'if no date set or include all then create sql for yesterday
-            If gDateSelect = "" Then
-                gDateSelect = "(checkDate = " & sBuildDBDate(DateTime.Now.AddDays(-1)) & " )"
+            If dateSelect = "" Then
+                dateSelect = "(checkDate = " & sBuildDBDate(DateTime.Now.AddDays(-1)) & " )"
                 gDateSelectionComment = " For tests checked yesterday (" & DateTime.Now.AddDays(-1).ToShortDateString & ")"
             End If
             'determine what results to include in results selection
             If IncludeDiscuss = True Then
                 ' These double-quoted strings are string literals in FoxPro SQL, not identifiers
                 ' as they would be in SQL Server.
-                gNotationSet = " (Notation = ""D"" ) "
+                notationSet = " (Notation = ""D"" ) "
             End If
             If IncludeSeeComments = True Then
-                If gNotationSet = "" Then
-                    gNotationSet = " (Notation = ""N"" and Comment <> """" ) "
+                If notationSet = "" Then
+                    notationSet = " (Notation = ""N"" and Comment <> """" ) "
                 Else
-                    gNotationSet = "(" & gNotationSet & " OR (Notation = ""N"" and Comment <> """" ) ) "
+                    notationSet = "(" & notationSet & " OR (Notation = ""N"" and Comment <> """" ) ) "
                 End If
             End If
             If IncludeUrgent = True Then
-                If gNotationSet = "" Then
-                    gNotationSet = " (Notation = ""R"") "
+                If notationSet = "" Then
+                    notationSet = " (Notation = ""R"") "
                 Else
-                    gNotationSet = "(" & gNotationSet & "or (Notation = ""R"") )"
+                    notationSet = "(" & notationSet & "or (Notation = ""R"") )"
                 End If
             End If
 
             'sql that gets all pathology reports based on constraints added
-            gMasterSelect = "SELECT  patients.DOB as MDDOB, pathol.DOB as DOB, pathol.patname as PathologyPatient_name, patients.SURNAME as MDSurname, patients.FIRSTNAME as MDFirstName, patients.mc_no as PracsoftMedicareNumber, pathol.mc_NO PathologyMedicareNumber, * from Pathol, patients  WHERE  (pathol.ur_no = patients.ur_no) "
+            masterSelect = "SELECT  patients.DOB as MDDOB, pathol.DOB as DOB, pathol.patname as PathologyPatient_name, patients.SURNAME as MDSurname, patients.FIRSTNAME as MDFirstName, patients.mc_no as PracsoftMedicareNumber, pathol.mc_NO PathologyMedicareNumber, * from Pathol, patients  WHERE  (pathol.ur_no = patients.ur_no) "
             ' The join condition already opens the WHERE clause, so each later filter is prefixed
             ' with AND.
-            If gNotationSet <> "" Then
-                gMasterSelect &= "AND " & gNotationSet
+            If notationSet <> "" Then
+                masterSelect &= "AND " & notationSet
             End If
-            If gDateSelect <> "" Then
-                gMasterSelect &= "AND " & gDateSelect
+            If dateSelect <> "" Then
+                masterSelect &= "AND " & dateSelect
             End If
-            gMasterSelect &= " ORDER BY checkdate "
-            Console.WriteLine(gMasterSelect)
+            masterSelect &= " ORDER BY checkdate "
+            Console.WriteLine(masterSelect)
 
-            oleDBAdapt = New OleDbDataAdapter(gMasterSelect, oleDbConn)
+            oleDBAdapt = New OleDbDataAdapter(masterSelect, oleDbConn)
             'set the connection string
             oleDbConn.ConnectionString = sBuildConnectionString()
             'load data set
@@ -366,28 +362,17 @@ Public Module SQL
         '   practice to replace with existing one
 
         Dim oleDbConn As OleDbConnection
-        Dim oleDBAdapt As OleDbDataAdapter
-        Dim dsPath As DataSet
-        Dim sSQL As String
 
         Dim masterSelect As String
-        Dim dateSelect As String
-        Dim notationSet As String
         masterSelect = ""
-        dateSelect = ""
-        notationSet = ""
         Dim updateCommand As OleDbCommand
 
         updateCommand = New OleDbCommand
 
         'setup a connection
         oleDbConn = New OleDbConnection
-        'create a dataset
-        dsPath = New DataSet
-        sSQL = ""
         Try
             masterSelect = "UPDATE  PS_PATIENT_BILLING SET GENERAL_NOTES = ? WHERE(PATIENT_ID = ?)"
-            oleDBAdapt = New OleDbDataAdapter
             oleDbConn.ConnectionString = sbuildMDW3ConnectionString(configurationid)
             'open connection
             oleDbConn.Open()
@@ -423,7 +408,6 @@ Public Module SQL
     ''' <remarks></remarks>
     Public Function GetPatientNote(ByVal patientId As String, ByVal configurationid As Integer) As String
         Dim oleDbConn As OleDbConnection
-        Dim sSQL As String
 
         Dim masterSelect As String
 
@@ -435,7 +419,6 @@ Public Module SQL
 
         'setup a connection
         oleDbConn = New OleDbConnection
-        sSQL = ""
         Try
             masterSelect = "SELECT general_notes FROM PS_PATIENT_BILLING WHERE PATIENT_ID = ?"
 
@@ -464,12 +447,11 @@ Public Module SQL
         Return Nothing
     End Function
 
-    Public Sub RemoveExitingPathologyPatientNotes(ByVal configurationid As Integer)
+    Public Sub RemoveExistingPathologyPatientNotes(ByVal configurationid As Integer)
         Dim oleDbConn As OleDbConnection
-        Dim sSQL As String
 
         Dim masterSelect As String
-        Dim existinNote As String
+        Dim existingNote As String
         Dim newNote As String
         masterSelect = ""
         Dim command As OleDbCommand
@@ -479,7 +461,6 @@ Public Module SQL
 
         'setup a connection
         oleDbConn = New OleDbConnection
-        sSQL = ""
 
         Try
             ' Only notes that match the same two-# pattern as getPathologyComments are read and
@@ -496,8 +477,8 @@ Public Module SQL
             command.CommandType = CommandType.Text
             reader = command.ExecuteReader()
             While (reader.Read())
-                existinNote = CStr(reader("General_Notes"))
-                newNote = RemoveExistingPathologyNote(existinNote)
+                existingNote = CStr(reader("General_Notes"))
+                newNote = RemoveExistingPathologyNote(existingNote)
                 'replace existing note
                 updatePatientNotes(CStr(reader("patient_id")), newNote, configurationid)
             End While

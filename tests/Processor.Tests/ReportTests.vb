@@ -127,8 +127,8 @@ Public Class ReportTests
             Assert.Equal("Check Patient DOB. Last pathology result had: 2/01/1980", note)
             CloseReportFile()
 
-            Assert.Equal("Dr J Smith", AbrreviateDrName("Dr. John A. Smith"))
-            Assert.Equal("Lee", AbrreviateDrName("Lee"))
+            Assert.Equal("Dr J Smith", AbbreviateDrName("Dr. John A. Smith"))
+            Assert.Equal("Lee", AbbreviateDrName("Lee"))
             Assert.Equal("abc  def", RemoveExistingPathologyNote("abc #x# def"))
             Assert.Equal("#abc", RemoveExistingPathologyNote("#abc"))
         End Using

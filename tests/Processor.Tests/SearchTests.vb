@@ -68,7 +68,7 @@ Public Class SearchTests
             Dim comments As DataTable = getPathologyComments(1).Tables("Comments")
             Assert.Equal({"SMITH", "JONES"}, comments.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Surname"))).OrderByDescending(Function(s) s).ToArray())
 
-            RemoveExitingPathologyPatientNotes(1)
+            RemoveExistingPathologyPatientNotes(1)
             Assert.Equal("Allergic to penicillin", GetPatientNote("1", 1))
             Assert.Equal("Prefers mornings", GetPatientNote("2", 1))
             Assert.Equal(0, getPathologyComments(1).Tables("Comments").Rows.Count)
