@@ -155,7 +155,7 @@ Partial Public Class ucEmailSetup
     ' END OPTION PROPERTIES
 
 
-    Private Sub UserControl1_Load( _
+    Private Sub ucEmailSetup_Load( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs) _
         Handles MyBase.Load

@@ -554,7 +554,7 @@ Public Class frmMain
         m_AddPatientNote = CType(sender, CheckBox).Checked
     End Sub
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniRemovePathComments.Click
+    Private Sub mniRemovePathComments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniRemovePathComments.Click
         If MsgBox("Are you sure you want to remove all Pathlogy Comments from PracSoft notes?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirmation") = MsgBoxResult.Yes Then
             ' Uses the configuration currently selected on the Setup tab.
             RemoveExistingPathologyPatientNotes(UcConfigurations1.SelectedConfigurationID)
@@ -562,7 +562,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniViewPathComments.Click
+    Private Sub mniViewPathComments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniViewPathComments.Click
         Dim view As frmViewPathologyComments
         view = New frmViewPathologyComments
         view.ShowDialog()

@@ -89,12 +89,6 @@ Module Module1
 
 
     Private Sub produceReport()
-        Dim errorvalues As ArrayList
-        errorvalues = New ArrayList()
-
-        Dim oMDW As MDW.MDW
-
-        oMDW = New MDW.MDW()
         PopulateHTMLReportHeader(m_username, m_LicenceKey, "recallconsole")
         Dim startTime As DateTime = DateTime.Now
 
