@@ -1,4 +1,4 @@
--- The host's tables, with the columns that 006_Processor/src/SQL.vb reads and writes, for the
+-- The host's tables, with the columns that Processor/src/SQL.vb reads and writes, for the
 -- SQLite files behind the OleDb stand-in (stubs/OleDb). Dates are text 'yyyy-MM-dd HH:mm:ss'.
 -- Version 3 (SQL Server, catalogue HCN): a file named by the configuration's Server setting.
 CREATE TABLE CM_PATIENT (
